@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="TVDisplaySystems.aspx.vb" Inherits="DisplaySystem_TVDisplaySystem" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="TVDisplaySystems.aspx.vb" Inherits="DisplaySystem_TVDisplaySystem" %>
 
 <!DOCTYPE html>
 <html xmlns="http://www.w3.org/1999/xhtml">

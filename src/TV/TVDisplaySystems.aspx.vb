@@ -22,6 +22,10 @@ Partial Class DisplaySystem_TVDisplaySystem
         End Try
     End Sub
     Sub CheckDisplaySystemcount()
+        lblDisplayCount.Text = RptView.Items.Count & "/" & _GenFun.CheckTVDisplayCount()
+        If RptView.Items.Count >= _GenFun.CheckTVDisplayCount() Then
+            divDisplayUnit.Visible = False
+        End If
     End Sub
     Sub FillDisplayDetails(ByVal DisplaySlno As Integer)
         Dim dtData As DataTable
