@@ -44,6 +44,13 @@
                             <div class="MaindivDisplay">
                                 <asp:Repeater ID="RptView" runat="server">
                                     <HeaderTemplate>
+                                        <table id="tblDisplayUnits" class="display">
+                                            <thead>
+                                                <tr>
+                                                    <th>Sl No</th><th>Clinic</th><th>Code</th><th>Type</th><th>IP TV</th><th>TV No</th><th>Tokens</th><th>Active</th>
+                                                    <th>ID</th><th>Name</th><th>Gender</th><th>Photo</th><th>Room</th><th>News</th><th>Token No</th><th>Manage</th><th>Edit</th>
+                                                </tr>
+                                            </thead>
                                     </HeaderTemplate>
                                     <ItemTemplate>
                                         <tr bgcolor="#f0efef" id="lstrow">
@@ -332,6 +339,10 @@
                                 <%-- Repeater --%>
                                 <asp:Repeater ID="rptManageDisplay" runat="server">
                                     <HeaderTemplate>
+                                        <table id="tblManageRooms">
+                                            <thead>
+                                                <tr><th>Sl No</th><th>Room</th><th>Delete</th></tr>
+                                            </thead>
                                     </HeaderTemplate>
                                     <ItemTemplate>
                                         <tr bgcolor="#f0efef" id="lstrow">
