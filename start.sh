@@ -32,7 +32,7 @@ http {
 }
 EOF
 trap 'kill $(jobs -p) 2>/dev/null; rm -rf "$run"' EXIT
-PATH="$root/stubs:$PATH" fastcgi-mono-server4 /applications=/:"$root/src" /socket=unix:"$run/fastcgi.socket" &
+PATH="$root/stubs:$PATH" fastcgi-mono-server4 /applications=/:"$root/src" /socket=unix /filename="$run/fastcgi.socket" &
 nginx -e "$run/error.log" -c "$run/nginx.conf" &
 echo "Serving http://127.0.0.1:$port/TV/TVDisplaySystems.aspx (Ctrl+C stops)"
 wait -n
