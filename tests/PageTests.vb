@@ -80,6 +80,9 @@ Public Class PageTests
             Assert.True(form.Shows("ShowError('Warning','" & check(3) & "')"), check(3))
             Assert.Null(form.UnitRow("TV-B"))
         Next
+        page = Await (Await page.Click("#DivViewRooms tbody tr input[name$='btnedit']")).Click("#btnClose")
+        page = Await AddUnit(page, "TV-B", "7")
+        Assert.True(page.Shows("ShowError('Warning','IP address already mapped to another display system')"), "after an edit")
     End Function
 
     <Fact>

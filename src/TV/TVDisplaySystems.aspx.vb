@@ -144,6 +144,7 @@ Partial Class DisplaySystem_TVDisplaySystem
             divBackground.Visible = True
             hdnmode.Value = ""
             hdnSlno.Value = ""
+            hdnipadd.Value = ""
             chkActive.Checked = True
             clear()
             DivNoContent.Visible = False
