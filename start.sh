@@ -1,5 +1,5 @@
 #!/usr/bin/env bash
-# Builds the site and serves it on 127.0.0.1 until Ctrl+C: Mono's ASP.NET (fastcgi-mono-server4) behind nginx.
+# Builds the site, installs its browser libraries (src/package.json) and serves it on 127.0.0.1 until Ctrl+C: Mono's ASP.NET (fastcgi-mono-server4) behind nginx.
 # PORT (8080 unless set) is where it listens; TV_DATA_DIR (src/App_Data unless set) holds the database and the error log.
 # The database is made from src/App_Data/schema.sql when it is missing.
 set -euo pipefail
@@ -7,6 +7,7 @@ root=$(cd "$(dirname "$0")" && pwd)
 port=${PORT:-8080}
 export TV_DATA_DIR=${TV_DATA_DIR:-$root/src/App_Data}
 dotnet build "$root/src/App.vbproj" -nologo -v quiet
+npm ci --prefix "$root/src" --no-audit --no-fund --loglevel=error
 mkdir -p "$TV_DATA_DIR"
 [ -f "$TV_DATA_DIR/TVDisplay.db" ] || sqlite3 "$TV_DATA_DIR/TVDisplay.db" < "$root/src/App_Data/schema.sql"
 run=$(mktemp -d)
@@ -17,6 +18,7 @@ pid $run/nginx.pid;
 events {}
 http {
     access_log off;
+    charset utf-8;
     client_body_temp_path $run/body;
     fastcgi_temp_path $run/fastcgi;
     server {

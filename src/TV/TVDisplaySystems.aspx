@@ -18,6 +18,9 @@
     <link href="../css/NSStyle.css" rel="stylesheet" type="text/css" />
     <link href="../CSS/jquery-DT-pagination.css" rel="stylesheet" type="text/css" />
     <link href="../CSS/Store.css" rel="stylesheet" type="text/css" />
+    <script src="../node_modules/jquery/dist/jquery.min.js" type="text/javascript"></script>
+    <script src="../node_modules/datatables.net/js/dataTables.min.js" type="text/javascript"></script>
+    <script src="TVDisplaySystems.js" type="text/javascript"></script>
 
 </head>
 
@@ -297,7 +300,7 @@
 
                                 <asp:Button ID="btnClose" CssClass="NewButton FooterButton" runat="server" Text="Close [Alt+O]" Style="margin-right: 5px;" ToolTip="Close" TabIndex="10" />
 
-                                <asp:Button ID="btSave" CssClass="NewButton FooterButton" runat="server" Text="Save [Alt+S]" Style="margin-right: 5px; display: none" ToolTip="Save" TabIndex="8" />
+                                <asp:Button ID="btSave" CssClass="NewButton FooterButton" runat="server" Text="Save [Alt+S]" Style="margin-right: 5px;" ToolTip="Save" TabIndex="8" />
 
                                 <asp:Button ID="btntempsave" CssClass="NewButton FooterButton" runat="server" Text=" Save " Style="margin-right: 5px; display: none;" ToolTip="Save" />
 
