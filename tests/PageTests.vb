@@ -172,6 +172,7 @@ Public Class PageTests
         Assert.Empty(RoomsMapped(page))
         page = Await page.Click("#btnAddRooms")
         Assert.Equal({"-Select-", "Room A", "Room B"}, RoomsOffered(page))
+        Assert.Empty(RoomsMapped(Await page.Click("#btnRoomClose")))
     End Function
 
     <Fact>
