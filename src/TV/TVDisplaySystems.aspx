@@ -125,7 +125,7 @@
                                     </FooterTemplate>
                                 </asp:Repeater>
                             </div>
-                            <div id="DivNoContent" style="margin-top: -20%; display: block" class="cssNoContent" runat="server">
+                            <div id="DivNoContent" style="display: block" class="cssNoContent" runat="server">
                                 No Data Found 
                             </div>
                         </div>
