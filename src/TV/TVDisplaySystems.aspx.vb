@@ -31,7 +31,7 @@ Partial Class DisplaySystem_TVDisplaySystem
         Dim dtData As DataTable
 
         dtData = _TVDisplaySystemBLL.LoadDisplayUnit(Session("HoCode"), DisplaySlno)
-        If Not IsNothing(dtData) And dtData.Rows.Count > 0 Then
+        If Not IsNothing(dtData) AndAlso dtData.Rows.Count > 0 Then
             If Not IsDBNull(dtData.Rows(0)("TDC_DESC")) Then
                 lblDisplaySystem.InnerText = dtData.Rows(0)("TDC_DESC")
             End If
@@ -46,7 +46,7 @@ Partial Class DisplaySystem_TVDisplaySystem
         Try
             Dim dtdata As DataTable
             dtdata = _TVDisplaySystemBLL.GetMultiClinic()
-            If Not IsNothing(dtdata) And dtdata.Rows.Count > 0 Then
+            If Not IsNothing(dtdata) AndAlso dtdata.Rows.Count > 0 Then
                 ddlClinic.Items.Clear()
                 ddlClinic.DataSource = dtdata
                 ddlClinic.DataTextField = "MHC_DESC"
@@ -71,7 +71,7 @@ Partial Class DisplaySystem_TVDisplaySystem
             ddlRooms.Items.Clear()
             hdnSelRoom.Value = 0
             dt = _TVDisplaySystemBLL.GetManageDisplay(hdnHoCode.Value, DisplayslNo)
-            If Not IsNothing(dt) And dt.Rows.Count > 0 Then
+            If Not IsNothing(dt) AndAlso dt.Rows.Count > 0 Then
                 For Each dr As DataRow In dt.Rows
                     hdnSelRoom.Value = hdnSelRoom.Value + "," + dr("TRN_SLNO").ToString()
                 Next
@@ -97,7 +97,7 @@ Partial Class DisplaySystem_TVDisplaySystem
             Dim dtData As DataTable
 
             dtData = _TVDisplaySystemBLL.LoadDisplayUnit(Session("HoCode"), 0)
-            If Not IsNothing(dtData) And dtData.Rows.Count > 0 Then
+            If Not IsNothing(dtData) AndAlso dtData.Rows.Count > 0 Then
                 DivViewRooms.Visible = True
                 DivNoContent.Visible = False
                 divDisplayUnit.Visible = True
@@ -122,7 +122,7 @@ Partial Class DisplaySystem_TVDisplaySystem
         Try
             Dim dtdata As DataTable
             dtdata = _TVDisplaySystemBLL.GetManageDisplay(Session("HoCode"), DisplayslNo)
-            If Not IsNothing(dtdata) And dtdata.Rows.Count > 0 Then
+            If Not IsNothing(dtdata) AndAlso dtdata.Rows.Count > 0 Then
                 DivViewRooms.Visible = True
                 divNoContentManage.Visible = False
                 rptManageDisplay.DataSource = dtdata
@@ -264,7 +264,7 @@ Partial Class DisplaySystem_TVDisplaySystem
                 hdnmode.Value = "E"
                 Dim dtData As DataTable
                 dtData = _TVDisplaySystemBLL.LoadDisplayUnit(DirectCast(e.Item.FindControl("hdnmhcode"), HtmlControls.HtmlInputHidden).Value, slno)
-                If Not IsNothing(dtData) And dtData.Rows.Count > 0 Then
+                If Not IsNothing(dtData) AndAlso dtData.Rows.Count > 0 Then
                     If Not IsDBNull(dtData.Rows(0)("TDC_SHORTCODE")) Then
                         txtCode.Value = dtData.Rows(0)("TDC_SHORTCODE").ToString
                     End If
