@@ -87,14 +87,17 @@ Public Class PageTests
 
     <Fact>
     Public Async Function EditingAUnitFillsTheFormFromTheDatabaseAndUpdatesIt() As Task
-        Dim page As IHtmlDocument = Await site.SignIn(site.NewClinic())
+        Dim clinic As String = site.NewClinic()
+        Dim page As IHtmlDocument = Await site.SignIn(clinic)
         page = Await FillNewUnit(page, "TV-A", "7")
         page.Field("chkShowVideo").IsChecked = True
         page.QuerySelector(Of IHtmlSelectElement)("#ddlselposition").Value = "LFT"
         page.Field("txtVideoWidth").Value = "40"
         page.Field("txtdrduration").Value = "12"
         page = Await page.Click("#btSave")
+        site.Sql("UPDATE TV_DISPLAY_UNIT SET TDC_BILLNO = 'Y', TDC_TOKENSPEECH = 'Y' WHERE MH_CODE = @p0", clinic)
         page = Await page.Click("#DivViewRooms tbody tr input[name$='btnedit']")
+        Assert.True(page.Field("chkBillno").IsChecked)
         Assert.Equal("TV-A", page.Field("txtCode").Value)
         Assert.Equal("Unit TV-A", page.QuerySelector(Of IHtmlTextAreaElement)("#txtName").Value)
         Assert.Equal("Title TV-A", page.Field("txttitle").Value)
@@ -115,6 +118,9 @@ Public Class PageTests
         Assert.True(page.Shows("ShowError('Info','Data updated successfully')"))
         Assert.Equal("9", page.UnitRow("TV-A")(6).TextContent.Trim())
         Assert.Single(page.QuerySelectorAll("#DivViewRooms tbody tr"))
+        Assert.True((Await page.Click("#DivViewRooms tbody tr input[name$='btnedit']")).Field("chkBillno").IsChecked, "kept")
+        page = Await page.Click("#btnAddDisplayUnit")
+        Assert.False(page.Field("chkBillno").IsChecked Or page.Field("chkspeech").IsChecked, "a new unit starts unticked")
     End Function
 
     ' Manage shows the unit and its rooms; Add Room offers the clinic's unmapped rooms of the unit's type.

@@ -195,6 +195,9 @@ Partial Class DisplaySystem_TVDisplaySystem
         ddltype.SelectedIndex = 0
         txttitle.Value = ""
         chkDoctorView.Checked = False
+        chkTokenView.Checked = False
+        chkspeech.Checked = False
+        chkBillno.Checked = False
     End Sub
     Protected Sub btnClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClose.Click
         Try
@@ -386,6 +389,11 @@ Partial Class DisplaySystem_TVDisplaySystem
                         chkspeech.Checked = True
                     Else
                         chkspeech.Checked = False
+                    End If
+                    If dtData.Rows(0)("TDC_BILLNO").ToString = "Y" Then
+                        chkBillno.Checked = True
+                    Else
+                        chkBillno.Checked = False
                     End If
                     If Not IsDBNull(dtData.Rows(0)("TDC_DISPLAYTITLE")) Then
                         txttitle.Value = dtData.Rows(0)("TDC_DISPLAYTITLE").ToString
