@@ -598,6 +598,8 @@ Partial Class DisplaySystem_TVDisplaySystem
         Catch ex As Exception
             Dim _GenFun As New GenFunction()
             _GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            _GenFun.RunScript(Me, "ShowError('Error','Failed to save');", True)
+            _GenFun.RunScript(Me, "checkIP();checkVideo();", True)
         End Try
     End Sub
     Protected Sub btnSaveRoom_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSaveRoom.Click
