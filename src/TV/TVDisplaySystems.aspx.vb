@@ -60,7 +60,6 @@ Partial Class DisplaySystem_TVDisplaySystem
 
             End If
         Catch ex As Exception
-            Dim _GenFun As New GenFunction()
             _GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
@@ -88,7 +87,6 @@ Partial Class DisplaySystem_TVDisplaySystem
                 ddlRooms.Items.Insert(0, "-Select-")
             End If
         Catch ex As Exception
-            Dim _GenFun As New GenFunction()
             _GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
@@ -113,7 +111,6 @@ Partial Class DisplaySystem_TVDisplaySystem
 
             End If
         Catch ex As Exception
-            Dim _GenFun As New GenFunction()
             _GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
@@ -134,7 +131,6 @@ Partial Class DisplaySystem_TVDisplaySystem
                 rptManageDisplay.DataBind()
             End If
         Catch ex As Exception
-            Dim _GenFun As New GenFunction()
             _GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
@@ -596,7 +592,6 @@ Partial Class DisplaySystem_TVDisplaySystem
                 _GenFun.RunScript(Me, "checkIP();checkVideo();", True)
             End If
         Catch ex As Exception
-            Dim _GenFun As New GenFunction()
             _GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
             _GenFun.RunScript(Me, "ShowError('Error','Failed to save');", True)
             _GenFun.RunScript(Me, "checkIP();checkVideo();", True)
@@ -626,7 +621,6 @@ Partial Class DisplaySystem_TVDisplaySystem
                 _GenFun.RunScript(Me, "checkIP();checkVideo();", True)
             End If
         Catch ex As Exception
-            Dim _GenFun As New GenFunction()
             _GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
@@ -654,7 +648,6 @@ Partial Class DisplaySystem_TVDisplaySystem
             End If
             _GenFun.RunScript(Me, "$('#btnAddRooms').focus();", True)
         Catch ex As Exception
-            Dim _GenFun As New GenFunction()
             _GenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
