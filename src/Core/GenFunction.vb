@@ -5,7 +5,7 @@ Imports System.Text
 
 Namespace Cylaza.Mediware.CAS.Core
 
-    ' The page's shared helpers: session check, page scripts, error log, client address, URL codes, unit limit.
+    ' The page's shared helpers: session check, page scripts, error log, URL codes, unit limit.
     Public Class GenFunction
 
         ' The folder that holds the database and the error log: TV_DATA_DIR where the start sets it, else App_Data.
@@ -41,10 +41,6 @@ Namespace Cylaza.Mediware.CAS.Core
                 Date.Now.ToString("yyyy-MM-dd HH:mm:ss") & " " & message & " " & detail1 & " " & detail2 & Environment.NewLine &
                 ex.ToString() & Environment.NewLine)
         End Sub
-
-        Public Function GetClientIPAddress() As String
-            Return HttpContext.Current.Request.UserHostAddress
-        End Function
 
         ' Encrypts the text with AES under the EncryptionKey setting, a random IV in front, as a URL-safe token.
         ' The page only asks for mode "A"; there is one cipher.

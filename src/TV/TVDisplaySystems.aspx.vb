@@ -144,8 +144,6 @@ Partial Class DisplaySystem_TVDisplaySystem
             chkActive.Checked = True
             clear()
             DivNoContent.Visible = False
-            Dim strclientIP As String
-            strclientIP = _GenFun.GetClientIPAddress()
             _GenFun.RunScript(Me, "$('#txtCode').focus();", False)
             If chkShowVideo.Checked Then
                 _GenFun.RunScript(Me, "$('#spnVideo').show();", True)
@@ -253,8 +251,6 @@ Partial Class DisplaySystem_TVDisplaySystem
     End Sub
     Protected Sub RptView_ItemCommand(ByVal source As System.Object, ByVal e As System.Web.UI.WebControls.RepeaterCommandEventArgs) Handles RptView.ItemCommand
         Dim slno As String = ""
-        Dim TrnSlno As String = ""
-        Dim Tdnslno As String = ""
         Try
             If e.CommandName = "Edit" Then
                 txtUnitUrl.Value = ""
@@ -652,7 +648,6 @@ Partial Class DisplaySystem_TVDisplaySystem
         End Try
     End Sub
     Protected Sub btndelete_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btndelete.ServerClick
-        Dim slno As String = ""
         Dim result As String = ""
         Dim objTvDisplayUnitDto As TVDisplayUnitDto
         Try
