@@ -420,7 +420,7 @@ Partial Class DisplaySystem_TVDisplaySystem
 
     End Sub
     Private Sub save()
-        Dim result As String
+        Dim result As Boolean
         Dim objTvDisplayUnitDto As TVDisplayUnitDto
         Dim data As DataTable
         Try
@@ -567,7 +567,6 @@ Partial Class DisplaySystem_TVDisplaySystem
                 End If
 
             End With
-            result = ""
             result = _TVDisplaySystemBLL.SaveTVDisplayUnit(objTvDisplayUnitDto, Trim(hdnmode.Value))
             If result Then
                 divDisplayUnitEntry.Visible = False
@@ -601,8 +600,7 @@ Partial Class DisplaySystem_TVDisplaySystem
                 _GenFun.RunScript(Me, "$('#ddlRooms').focus();", True)
                 Exit Sub
             End If
-            Dim result As String
-            result = ""
+            Dim result As Boolean
             result = _TVDisplaySystemBLL.SaveRoomMapping(ddlRooms.SelectedValue.Trim, hdnSlno.Value.Trim)
             If result Then
                 _GenFun.RunScript(Me, "ShowError('Info','Data saved successfully');", False)
@@ -631,7 +629,7 @@ Partial Class DisplaySystem_TVDisplaySystem
                         Tdnslno = DirectCast(rptManageDisplay.Items(i).FindControl("hidTdnSlno"), HtmlControls.HtmlInputHidden).Value
                     End If
                 Next
-                Dim result As String = ""
+                Dim result As Boolean
                 result = _TVDisplaySystemBLL.DeleteManageDispaly(TrnSlno, Tdnslno, Session("UserCode"))
                 If result Then
                     _GenFun.RunScript(Me, "ShowError('Info','Data deleted successfully');", False)
@@ -648,7 +646,7 @@ Partial Class DisplaySystem_TVDisplaySystem
         End Try
     End Sub
     Protected Sub btndelete_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btndelete.ServerClick
-        Dim result As String = ""
+        Dim result As Boolean
         Dim objTvDisplayUnitDto As TVDisplayUnitDto
         Try
             hdnmode.Value = "D"
