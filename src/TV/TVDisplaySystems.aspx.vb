@@ -457,7 +457,7 @@ Partial Class DisplaySystem_TVDisplaySystem
             With objTvDisplayUnitDto
 
                 If Not IsDBNull(Trim(hdnSlno.Value)) Then
-                    .TDN_SLNO = CInt(Trim(Val(hdnSlno.Value)))
+                    .TDN_SLNO = CInt(Val(hdnSlno.Value))
                 End If
                 .TDC_DESC = txtName.Value.Replace("'", "")
                 .US_CODE = Session("UserCode")
@@ -656,7 +656,7 @@ Partial Class DisplaySystem_TVDisplaySystem
             With objTvDisplayUnitDto
 
                 If Not IsDBNull(Trim(hdnSlno.Value)) Then
-                    .TDN_SLNO = CInt(Trim(Val(hdnSlno.Value)))
+                    .TDN_SLNO = CInt(Val(hdnSlno.Value))
                 End If
                 .MHCode = hdnHoCode.Value
 
