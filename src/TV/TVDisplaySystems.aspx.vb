@@ -65,7 +65,7 @@ Partial Class DisplaySystem_TVDisplaySystem
     End Sub
     Sub FillDdlRooms(ByVal DisplayslNo As Integer)
         Try
-            Dim dtata As DataTable
+            Dim dtRooms As DataTable
             Dim dt As DataTable
             ddlRooms.Items.Clear()
             hdnSelRoom.Value = 0
@@ -76,9 +76,9 @@ Partial Class DisplaySystem_TVDisplaySystem
                 Next
             End If
 
-            dtata = _TVDisplaySystemBLL.GetDisplayRoomForEqAndDoc(hdnHoCode.Value, "", hdnSelRoom.Value.Trim(), hidtype.Value.Trim(), "")
-            If dtata.Rows.Count > 0 Then
-                ddlRooms.DataSource = dtata
+            dtRooms = _TVDisplaySystemBLL.GetDisplayRoomForEqAndDoc(hdnHoCode.Value, "", hdnSelRoom.Value.Trim(), hidtype.Value.Trim(), "")
+            If dtRooms.Rows.Count > 0 Then
+                ddlRooms.DataSource = dtRooms
                 ddlRooms.DataTextField = "TRC_DISPLAYNAME"
                 ddlRooms.DataValueField = "TRN_SLNO"
                 ddlRooms.DataBind()
